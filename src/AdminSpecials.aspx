@@ -1,0 +1,12 @@
+<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="AdminSpecials.aspx.vb" Inherits="MelriVo.AdminSpecials" %>
+<asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+    <p><asp:Button ID="btnAddNew" runat="server" Text="Add New" /></p>
+    <asp:GridView ID="GridView1" runat="server" DataSourceID="SqlDataSource1" AutoGenerateColumns="False">
+        <Columns>
+            <asp:HyperLinkField HeaderText="Name" DataTextField="fldName" DataNavigateUrlFields="fldID" DataNavigateUrlFormatString="AdminSpecial.aspx?id={0}" />
+            <asp:BoundField HeaderText="Order" DataField="fldOrder" />
+        </Columns>
+    </asp:GridView>
+    <asp:SqlDataSource ID="SqlDataSource1" runat="server" ConnectionString="<%$ ConnectionStrings:ConnectionString %>"
+        SelectCommand="SELECT fldID, fldName, fldOrder FROM Specials ORDER BY fldOrder" />
+</asp:Content>
