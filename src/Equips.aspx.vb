@@ -15,7 +15,7 @@ Partial Public Class AdminEquips
     '**** Add New button ****
     Protected Sub btnAddNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddNew.Click
 
-        Response.Redirect("AdminEquip.aspx")
+        Response.Redirect("AdminPreOwn.aspx")
 
     End Sub
     '**** end Add New button ****
