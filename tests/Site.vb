@@ -82,8 +82,3 @@ Public Class Site
         Return (response.RequestMessage.RequestUri.PathAndQuery, response.Content.ReadAsStringAsync().Result)
     End Function
 End Class
-
-<CollectionDefinition("Site")>
-Public Class SiteCollection
-    Implements ICollectionFixture(Of Site)
-End Class
