@@ -60,11 +60,11 @@ Public Class AdminAdmin
 
             conn.Open()
             sqlComNav.ExecuteNonQuery()
+            Response.Redirect("AdminAdmins.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString())
         Finally
             conn.Close()
-            Response.Redirect("AdminAdmins.aspx")
         End Try
 
     End Sub
@@ -83,11 +83,11 @@ Public Class AdminAdmin
             sqlComNav.Connection = conn
             conn.Open()
             sqlComNav.ExecuteNonQuery()
+            Response.Redirect("AdminAdmins.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString())
         Finally
             conn.Close()
-            Response.Redirect("AdminAdmins.aspx")
         End Try
 
     End Sub

@@ -96,12 +96,11 @@ Partial Public Class AdminPage
             cmd.Connection = conn
             conn.Open()
             cmd.ExecuteNonQuery()
+            Response.Redirect("AdminPages.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString)
         Finally
             conn.Close()
-
-            Response.Redirect("AdminPages.aspx")
         End Try
 
     End Sub

@@ -101,6 +101,7 @@ Partial Public Class AdminPreOwn
                 cmd.ExecuteNonQuery()
             Else
                 id = cmd.ExecuteScalar()
+                txtID.Text = id
             End If
 
             'imageupload
@@ -125,12 +126,11 @@ Partial Public Class AdminPreOwn
                 ResizeImage(sTempDirectory & "\" & sFileName, sAppDirectory, id, x, True)
             End If
             file = Nothing
+            Response.Redirect("AdminPreOwns.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString)
         Finally
             conn.Close()
-
-            Response.Redirect("AdminPreOwns.aspx")
         End Try
     End Sub
     Protected Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
@@ -149,12 +149,11 @@ Partial Public Class AdminPreOwn
             cmd.Connection = conn
             conn.Open()
             cmd.ExecuteNonQuery()
+            Response.Redirect("AdminPreOwns.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString)
         Finally
             conn.Close()
-
-            Response.Redirect("AdminPreOwns.aspx")
         End Try
     End Sub
 End Class

@@ -79,6 +79,7 @@ Public Class AdminSpecial
                 sqlComNav.ExecuteNonQuery()
             Else
                 Last_ID = sqlComNav.ExecuteScalar()
+                txtID.Text = Last_ID
             End If
 
             sTempDirectory = Server.MapPath(sTempBase)
@@ -99,11 +100,11 @@ Public Class AdminSpecial
                 ResizeImage(sTempDirectory & "\" & sFileName, sAppDirectory, Last_ID, x, True)
             End If
             oFile = Nothing
+            Response.Redirect("AdminSpecials.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString())
         Finally
             conn.Close()
-            Response.Redirect("AdminSpecials.aspx")
         End Try
 
     End Sub
@@ -122,11 +123,11 @@ Public Class AdminSpecial
             sqlComNav.Connection = conn
             conn.Open()
             sqlComNav.ExecuteNonQuery()
+            Response.Redirect("AdminSpecials.aspx")
         Catch ex As Exception
             Master.ShowMessage(ex.ToString())
         Finally
             conn.Close()
-            Response.Redirect("AdminSpecials.aspx")
         End Try
 
     End Sub
