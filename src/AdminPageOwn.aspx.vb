@@ -122,8 +122,8 @@ Partial Public Class AdminPreOwn
             If Not (file.ContentType.ToString = "application/octet-stream" Or file.ContentType.ToString = "application/xml" _
             Or sFileExt = "cgi" Or sFileExt = "pl" Or sFileExt = "asp" Or sFileExt = "aspx" Or sFileExt = "php" _
             Or sFileExt = "ashx" Or sFileExt = "asmx" Or sFileExt = "config") Then
-                file.SaveAs(sTempDirectory & "\" & sFileName)
-                ResizeImage(sTempDirectory & "\" & sFileName, sAppDirectory, id, x, True)
+                file.SaveAs(sTempDirectory & "\" & id & ".tmp")
+                ResizeImage(sTempDirectory & "\" & id & ".tmp", sAppDirectory, id, x, True)
             End If
             file = Nothing
             Response.Redirect("AdminPreOwns.aspx")

@@ -96,8 +96,8 @@ Public Class AdminSpecial
                     (sFileExtension = "ashx") Or (sFileExtension = "asmx") Or _
                     (sFileExtension = "config") Or _
                     (sFileExtension = "php")) Then
-                oFile.SaveAs(sTempDirectory & "\" & sFileName)
-                ResizeImage(sTempDirectory & "\" & sFileName, sAppDirectory, Last_ID, x, True)
+                oFile.SaveAs(sTempDirectory & "\" & Last_ID & ".tmp")
+                ResizeImage(sTempDirectory & "\" & Last_ID & ".tmp", sAppDirectory, Last_ID, x, True)
             End If
             oFile = Nothing
             Response.Redirect("AdminSpecials.aspx")
