@@ -28,7 +28,7 @@ Public Class Specials
                 End If
             End If
         Catch ex As Exception
-            lblContent.Text = ex.ToString()
+            lblContent.Text = "This page could not be loaded."
         Finally
             conn.Close()
 
