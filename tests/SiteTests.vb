@@ -29,13 +29,20 @@ Public Class SiteTests
         Assert.Equal("/AdminPages.aspx", site.Get("AdminPage.aspx?id=abc").Url)
     End Sub
 
+    ' The admin pages show it and stay; the public page shows no details.
     <Fact>
     Public Sub AStatementThatTheDatabaseRejectsShowsItsMessage()
-        Sqlite("ALTER TABLE Admins RENAME TO Admins2")
+        Dim page = site.Get("AdminPage.aspx?id=1"), equipment = site.Get("AdminPreOwn.aspx?id=1")
+        Sqlite("ALTER TABLE Admins RENAME TO Admins2; ALTER TABLE PreOwnedEquipment RENAME TO PreOwned2; ALTER TABLE Pages RENAME COLUMN fldContent TO fldContent2")
         Try
             Assert.Contains("SqlException (0x80131904): SQLite Error 1: &#39;no such table: Admins&#39;", site.Get("AdminAdmin.aspx?id=1").Html)
+            Assert.Contains("no such column: fldContent", site.Post(page, "btnSave").Html)
+            Assert.Contains("no such table: PreOwnedEquipment", site.Post(equipment, "btnDelete").Html)
+            Dim specials As String = site.Get("Specials.aspx").Html
+            Assert.Contains("This page could not be loaded.", specials)
+            Assert.DoesNotContain("Exception", specials)
         Finally
-            Sqlite("ALTER TABLE Admins2 RENAME TO Admins")
+            Sqlite("ALTER TABLE Admins2 RENAME TO Admins; ALTER TABLE PreOwned2 RENAME TO PreOwnedEquipment; ALTER TABLE Pages RENAME COLUMN fldContent2 TO fldContent")
         End Try
     End Sub
 
@@ -54,6 +61,7 @@ Public Class SiteTests
         Dim id As String = Regex.Match(added.Html, editor & "\?id=(\d+)"">Plough<").Groups(1).Value
         Dim picture As String = Path.Combine(Site.Root, "src", "Images", folder, id & ".jpg")
         Assert.Equal(200, JpegWidth(site.Bytes("Images/" & folder & "/" & id & ".jpg")))
+        Assert.Contains("FormatException", site.Post(site.Get(editor), "btnSave", "txtName", "Roller", "txtOrder", "five").Html)
         Assert.False(File.Exists(Path.Combine(Site.Root, "src", "Images", "Temp", "plough.bmp")))
 
         Dim page = site.Get(editor & "?id=" & id)
@@ -76,6 +84,16 @@ Public Class SiteTests
         Assert.NotEqual("", id)
         Assert.False(File.Exists(Path.Combine(Site.Root, "src", "Images", "Temp", "harrow.aspx")))
         Assert.False(File.Exists(Path.Combine(Site.Root, "src", "Images", "preown", id & ".jpg")))
+
+        ' A file that is no picture: the error is shown, the file keeps no name of the browser's, and a
+        ' second Save does not add the item again.
+        Dim failed = site.Post(site.Get("AdminPreOwn.aspx"), "btnSave", "prices.htm", Encoding.ASCII.GetBytes("<p>Prices</p>"), "text/html",
+                               "txtName", "Roller", "txtOrder", "7")
+        Assert.Equal("/AdminPreOwn.aspx", failed.Url)
+        Assert.False(File.Exists(Path.Combine(Site.Root, "src", "Images", "Temp", "prices.htm")))
+        Dim ids = Regex.Matches(site.Post(failed, "btnSave").Html, "AdminPreOwn\.aspx\?id=(\d+)"">Roller<")
+        Assert.Single(ids)
+        File.Delete(Path.Combine(Site.Root, "src", "Images", "Temp", ids(0).Groups(1).Value & ".tmp"))
     End Sub
 
     <Fact>
