@@ -1,4 +1,4 @@
-<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="Equips.aspx.vb" Inherits="MelriVo.AdminEquips" %>
+<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="AdminEquips.aspx.vb" Inherits="MelriVo.AdminEquips" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <p><asp:Button ID="btnAddNew" runat="server" Text="Add New" /></p>
     <asp:GridView ID="GridView1" runat="server" DataSourceID="SqlDataSource1" AutoGenerateColumns="False">

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="AdminPageOwn.aspx.vb" Inherits="MelriVo.AdminPreOwn" %>
+<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="AdminPreOwn.aspx.vb" Inherits="MelriVo.AdminPreOwn" %>
 <%@ Register Assembly="InnovaStudio" Namespace="InnovaStudio" TagPrefix="editor" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <p>Name: <asp:TextBox ID="txtName" runat="server" />

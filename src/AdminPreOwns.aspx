@@ -1,4 +1,4 @@
-<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="AdminPageOwns.aspx.vb" Inherits="MelriVo.AdminPreOwns" %>
+<%@ Page Language="VB" MasterPageFile="~/Admin.Master" AutoEventWireup="false" CodeBehind="AdminPreOwns.aspx.vb" Inherits="MelriVo.AdminPreOwns" %>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
     <p><asp:Button ID="btnAddNew" runat="server" Text="Add New" /></p>
     <asp:GridView ID="GridView1" runat="server" DataSourceID="SqlDataSource1" AutoGenerateColumns="False">
