@@ -18,7 +18,7 @@ Partial Public Class AdminPreOwn
     Dim sAppBase As String = "/Images/preown"
     Dim sAppDirectory As String
 
-    Dim x As Int16 = 200
+    Dim iImageWidth As Int16 = 200
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim id As String = Trim(Request.QueryString("id"))
@@ -91,9 +91,9 @@ Partial Public Class AdminPreOwn
             Dim param2 As New Data.SqlClient.SqlParameter("@Desc", Data.SqlDbType.VarChar)
             param2.Value = oEdit1.Text
             cmd.Parameters.Add(param2)
-            Dim param11 As New Data.SqlClient.SqlParameter("@Order", Data.SqlDbType.BigInt)
-            param11.Value = txtOrder.Text
-            cmd.Parameters.Add(param11)
+            Dim param3 As New Data.SqlClient.SqlParameter("@Order", Data.SqlDbType.BigInt)
+            param3.Value = txtOrder.Text
+            cmd.Parameters.Add(param3)
 
             cmd.Connection = conn
             conn.Open()
@@ -123,7 +123,7 @@ Partial Public Class AdminPreOwn
             Or sFileExt = "cgi" Or sFileExt = "pl" Or sFileExt = "asp" Or sFileExt = "aspx" Or sFileExt = "php" _
             Or sFileExt = "ashx" Or sFileExt = "asmx" Or sFileExt = "config") Then
                 file.SaveAs(sTempDirectory & "\" & id & ".tmp")
-                ResizeImage(sTempDirectory & "\" & id & ".tmp", sAppDirectory, id, x, True)
+                ResizeImage(sTempDirectory & "\" & id & ".tmp", sAppDirectory, id, iImageWidth, True)
             End If
             file = Nothing
             Response.Redirect("AdminPreOwns.aspx")

@@ -9,7 +9,7 @@ Public Class AdminSpecial
     Dim sTempDirectory As String
     Dim sAppBase As String = "/Images/special"
     Dim sAppDirectory As String
-    Dim x As Int16 = 200
+    Dim iImageWidth As Int16 = 200
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim id As String = Trim(Request.QueryString("id"))
@@ -97,7 +97,7 @@ Public Class AdminSpecial
                     (sFileExtension = "config") Or _
                     (sFileExtension = "php")) Then
                 oFile.SaveAs(sTempDirectory & "\" & Last_ID & ".tmp")
-                ResizeImage(sTempDirectory & "\" & Last_ID & ".tmp", sAppDirectory, Last_ID, x, True)
+                ResizeImage(sTempDirectory & "\" & Last_ID & ".tmp", sAppDirectory, Last_ID, iImageWidth, True)
             End If
             oFile = Nothing
             Response.Redirect("AdminSpecials.aspx")
