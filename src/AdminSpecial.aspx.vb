@@ -86,7 +86,6 @@ Public Class AdminSpecial
             sAppDirectory = Server.MapPath(sAppBase)
 
             Dim oFile As System.Web.HttpPostedFile = uplImage.PostedFile
-            Dim sContent As String
             Dim sFileName As String = System.IO.Path.GetFileName(oFile.FileName).TrimEnd("."c, " "c)
             Dim sFileExtension As String = sFileName.Substring(sFileName.LastIndexOf(".") + 1).ToLowerInvariant()
             If Not ((oFile.ContentType.ToString() = "application/octet-stream") Or _
